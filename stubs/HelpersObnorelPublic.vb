@@ -68,10 +68,11 @@ Namespace HelpersObnorelPublic
             page.Header.Controls.Add(script)
         End Sub
 
-        ' Registers the block, under key, on the page that the request runs.
+        ' Registers the block, under key, on the page that the request runs. It goes at the end of
+        ' the form, so that what it runs at once finds the page's controls.
         Public Shared Sub RegisterClientScriptBlock(script As String, key As String)
             Dim page As Page = HttpContext.Current.Handler
-            page.ClientScript.RegisterClientScriptBlock(page.GetType(), key, script, True)
+            page.ClientScript.RegisterStartupScript(page.GetType(), key, script, True)
         End Sub
     End Class
 End Namespace
