@@ -137,7 +137,7 @@ Partial Public Class _dev_miaAutoprov
         js.Append(lf & "});")
 
         js.Append(lf & "function sendToSDK() {")
-        js.Append(lf & "    if (typeof qt != 'undefined') {")
+        js.Append(lf & "    if (typeof qtChannel != 'undefined') {")
         js.Append(lf & "        addLog('Sending data to SDK thru \""jsSetLicInfo()\""...');")
         js.AppendFormat(lf & "  qtChannel.jsSetLicInfo( unescape($('#{0}').val()) )", hid_xml.ClientID)
         js.Append(lf & "    } else {")
