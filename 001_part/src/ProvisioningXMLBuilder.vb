@@ -16,7 +16,7 @@ Public Class RootProvisioning
     Class c_Provisioning
         <XmlArray("SIPAccounts")>
         <XmlArrayItem("SIPAccount")>
-        Public Property SipSccounts As List(Of c_SipAccount)
+        Public Property SipAccounts As List(Of c_SipAccount)
 
         <XmlElement("EncryptedProvisioningData")>
         Public Property EncryptedProvisioningData As String

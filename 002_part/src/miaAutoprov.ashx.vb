@@ -38,7 +38,7 @@ Public Class _dev_miaAutoprovHandler
             If field.Key = "UniqueIDOfAccount" OrElse field.Key = "dummy" Then Continue For
             sipAccount.Params.Add(New ProvisioningXMLBuilder.Param With {.Name = field.Key, .Value = field.Value, .Encrypted = EncryptedFields.Contains(field.Key)})
         Next
-        Dim root As New Provisioning With {.Provisioning = New Provisioning.c_Provisioning With {.SipSccounts = New List(Of Provisioning.c_Provisioning.c_SipAccount) From {sipAccount}}}
+        Dim root As New Provisioning With {.Provisioning = New Provisioning.c_Provisioning With {.SipAccounts = New List(Of Provisioning.c_Provisioning.c_SipAccount) From {sipAccount}}}
         context.Response.ContentType = "text/xml"
         Call New XmlSerializer(GetType(Provisioning)).Serialize(context.Response.Output, root)
     End Sub
