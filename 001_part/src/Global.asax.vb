@@ -68,7 +68,7 @@ Public Class [Global]
     End Sub
 
 
-    Private Sub Global_AcquireRequestState(sender As Object, e As EventArgs) Handles Me.PostAcquireRequestState
+    Private Sub Global_PostAcquireRequestState(sender As Object, e As EventArgs) Handles Me.PostAcquireRequestState
         ' add request server
         Dim pServer As String = Context.Request.QueryString.Item("server_guid")
         If pServer > "" Then
