@@ -17,13 +17,11 @@ Public Class Schemes
     Private Shared _dbTableParams As String = HelpersAutoprov.DB.GetTableName(dbTables.XWCG_Params)
 
     Public Shared Function GetAllSchemes() As DataTable
-        Dim tbl As DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTable, "Deleted=0", "")
-        Return tbl
+        Return HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTable, "Deleted=0", "")
     End Function
 
     Public Shared Function GetAllParams() As DataTable
-        Dim tbl As DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTableParams, "Deleted=0", "")
-        Return tbl
+        Return HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTableParams, "Deleted=0", "")
     End Function
 
 End Class

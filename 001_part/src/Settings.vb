@@ -15,9 +15,7 @@ Public Class Settings
     Public Shared Function GetSettingValue(settingType As AutoprovConsts.Intern.SettingType) As String
         Dim tblXWCG_Settings = HelpersAutoprov.DB.GetTableName(dbTables.XWCG_Settings)
         Dim filter As String = String.Format("SettingType='{0}'", CType(settingType, Int32))
-        Dim settingValue As String = CType(HelpersObnorelPublic.SQL2.SELECT_SCALAR_FROM_TABLE(tblXWCG_Settings, "settingValue", filter, GetType(String)), String)
-
-        Return settingValue
+        Return HelpersObnorelPublic.SQL2.SELECT_SCALAR_FROM_TABLE(tblXWCG_Settings, "settingValue", filter, GetType(String))
     End Function
 End Class
 End Class

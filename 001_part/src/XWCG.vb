@@ -15,11 +15,10 @@ Imports System.Web
 Partial Public Class Queries2
 Public Class XWCG
     Public Shared Function getScheme(phoneId As String) As DataRow
-        Dim Schemes As String = HelpersAutoprov.DB.GetTableName(dbTables.XWCG_Schemes)
+        Dim tblXWCG_Schemes = HelpersAutoprov.DB.GetTableName(dbTables.XWCG_Schemes)
         Dim filter = String.Format("active=1 AND Deleted=0 AND (GUID='{0}' OR phoneId='{0}')", Replace(phoneId, "'", "''"))
 
-        Dim oRow = SQL2.SELECT_ROW_FROM_TABLE(Schemes, filter, True)
-        Return oRow
+        Return SQL2.SELECT_ROW_FROM_TABLE(tblXWCG_Schemes, filter, True)
     End Function
     Public Shared Function getParams(schemeGUID As String, lcid As String, paramsType As ParamsTypes, messageType As MessageTypes) As DataRow
         Dim tblXWCG_Params = HelpersAutoprov.DB.GetTableName(dbTables.XWCG_Params)
