@@ -99,7 +99,7 @@ Partial Public Class _dev_miaAutoprov
         js.Append(lf & "}")
 
         ' jQueryAjax(request url, timeout in seconds, data to send, success handler, error handler, complete handler)
-        Dim setData As StringBuilder
+        Dim onError As StringBuilder
         Dim success As StringBuilder
         Dim urlRequested As String = "miaAutoprov.ashx"
         ' This is JavaScript source text, not data. It is placed unquoted after "data:", so it
@@ -115,12 +115,12 @@ Partial Public Class _dev_miaAutoprov
         success.Append(lf & "         addLog('Receiving data, length: ' + xmlString.length);")
         success.Append(lf & "         sendToSDK();")
 
-        setData = New StringBuilder
-        setData.Append("console.info('xhr', xhr);")
+        onError = New StringBuilder
+        onError.Append("console.info('xhr', xhr);")
         js.Append(lf & "function sendAutoprovData() {")
-        ' setData is passed as the error handler, so a failed request only logs the xhr object to
+        ' onError is the error handler, so a failed request only logs the xhr object to
         ' the console. The complete handler is left empty.
-        js.Append(jQueryAjax(urlRequested, 20, dataToSend, success.ToString, setData.ToString, ""))
+        js.Append(jQueryAjax(urlRequested, 20, dataToSend, success.ToString, onError.ToString, ""))
         js.Append(lf & "}")
 
         js.Append(lf & "$(function(){")
